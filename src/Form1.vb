@@ -303,6 +303,7 @@ Public Class Form1
                                 found = True
                                 Exit For
                             End If
+                            found = True
                         End If
                     Next
 
@@ -355,6 +356,7 @@ Public Class Form1
                                 found = True
                                 Exit For
                             End If
+                            found = True
                         End If
                     Next
 
