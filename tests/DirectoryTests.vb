@@ -11,7 +11,7 @@ Public Class DirectoryTests
             run.Click("^Browse For Folder$", 100, 87) ' the tree's "Personal": HOME
             run.Click("^OK$")
 
-            InstallerRun.WaitUntil(Function() run.Requests().Count = 2, "the new installer's request")
+            InstallerRun.WaitUntil(Function() run.Server.Requests().Count = 2, "the new installer's request")
             run.WaitForWindow("^Directory: " & Text.RegularExpressions.Regex.Escape(run.Home) & "$")
             Dim stored As String = File.ReadAllText(Path.Combine(run.Home, ".mono", "registry", "CurrentUser", "software", "telmedor", "quescall", "values.xml"))
             Assert.Matches("name=""locationr""\s+type=""string"">" & Text.RegularExpressions.Regex.Escape(run.Home) & "<", stored)
@@ -31,7 +31,7 @@ Public Class DirectoryTests
 
             Assert.InRange((DateTime.Now - cancelled).TotalSeconds, 4, 20)
             Assert.Contains("quescall 1.2.0.0", printed)
-            Assert.Equal({"dependencies.xml"}, run.Requests())
+            Assert.Equal({"dependencies.xml"}, run.Server.Requests())
         End Using
     End Sub
 End Class

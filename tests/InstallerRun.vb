@@ -25,7 +25,7 @@ Public Class InstallerRun
 
     ''' <param name="withServer">False: http_proxy names a port where nothing listens.</param>
     Public Sub New(Optional withServer As Boolean = True)
-        Directory.CreateDirectory(Path.Combine(Home, "Desktop"))
+        Directory.CreateDirectory(Path.Combine(Home, "Desktop")) ' a user's desktop folder, which Windows always has
         Directory.CreateDirectory(ServedFolder)
         For Each served As String In Directory.GetFiles(Path.Combine(Root, "stubs", "update"))
             File.Copy(served, Path.Combine(ServedFolder, Path.GetFileName(served)))
@@ -99,10 +99,6 @@ Public Class InstallerRun
         Assert.True(installer.WaitForExit(60000), "the installer did not end")
         Assert.True(output.Wait(30000), "quescall did not end")
         Return output.Result
-    End Function
-
-    Public Function Requests() As List(Of String)
-        Return Server.Requests()
     End Function
 
     Public Shared Sub WaitUntil(condition As Func(Of Boolean), what As String)

@@ -9,7 +9,7 @@ Public Class UpdateTests
             Dim printed As String = run.WaitForExit()
 
             Assert.Contains("quescall 1.2.0.0", printed)
-            Assert.Equal({"dependencies.xml"}, run.Requests())
+            Assert.Equal({"dependencies.xml"}, run.Server.Requests())
         End Using
     End Sub
 
@@ -23,7 +23,7 @@ Public Class UpdateTests
             run.Click("^Update$")
             Dim printed As String = run.WaitForExit()
 
-            Assert.Equal({"dependencies.xml", "quescall-1.2.0.0.bin", "extra-1.txt"}, run.Requests())
+            Assert.Equal({"dependencies.xml", "quescall-1.2.0.0.bin", "extra-1.txt"}, run.Server.Requests())
             Assert.Equal("served", File.ReadAllText(Path.Combine(run.ProgramFolder, "extra.txt")))
             Assert.Contains("quescall 1.2.0.0", printed)
         End Using
