@@ -209,6 +209,7 @@ Public Class Form1
             Else
                 programLocation = localPath
             End If
+            localPath = programLocation
             BackgroundWorkerXMLFiles.RunWorkerAsync()
 
             LabelVerzeichnis.Text = "Directory: " & programLocation

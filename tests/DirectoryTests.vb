@@ -2,7 +2,7 @@
 Public Class DirectoryTests
 
     <Fact>
-    Public Sub ChangeDirectory_OK_StoresTheFolderAndStartsTheInstallerAgain()
+    Public Sub ChangeDirectory_OK_StoresTheFolderAndTheInstallerStartedAgainInstallsThere()
         Using run As New InstallerRun()
             run.Start()
             run.WaitForWindow("^Install$")
@@ -15,6 +15,12 @@ Public Class DirectoryTests
             run.WaitForWindow("^Directory: " & Text.RegularExpressions.Regex.Escape(run.Home) & "$")
             Dim stored As String = File.ReadAllText(Path.Combine(run.Home, ".mono", "registry", "CurrentUser", "software", "telmedor", "quescall", "values.xml"))
             Assert.Matches("name=""locationr""\s+type=""string"">" & Text.RegularExpressions.Regex.Escape(run.Home) & "<", stored)
+
+            run.Click("^Update$")
+            Dim printed As String = run.WaitForExit()
+            Assert.True(File.Exists(Path.Combine(run.Home, "quescall.exe")), "quescall.exe in the chosen folder")
+            Assert.Contains("Target=" & Path.Combine(run.Home, "quescall.exe"), File.ReadAllLines(Path.Combine(run.Home, "Desktop", "quescall.lnk")))
+            Assert.Contains("quescall 1.2.0.0", printed)
         End Using
     End Sub
 
