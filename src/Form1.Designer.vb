@@ -29,7 +29,7 @@ Partial Class Form1
         Me.PictureBoxIcon = New System.Windows.Forms.PictureBox()
         Me.LabelVerzeichnis = New System.Windows.Forms.Label()
         Me.Button2 = New System.Windows.Forms.Button()
-        Me.FolderBrowserDialogInstalltionDirectory = New System.Windows.Forms.FolderBrowserDialog()
+        Me.FolderBrowserDialogInstallationDirectory = New System.Windows.Forms.FolderBrowserDialog()
         Me.CheckBox1 = New System.Windows.Forms.CheckBox()
         Me.CheckBox2 = New System.Windows.Forms.CheckBox()
         Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
@@ -170,7 +170,7 @@ Partial Class Form1
     Friend WithEvents PictureBoxIcon As System.Windows.Forms.PictureBox
     Friend WithEvents LabelVerzeichnis As System.Windows.Forms.Label
     Friend WithEvents Button2 As System.Windows.Forms.Button
-    Friend WithEvents FolderBrowserDialogInstalltionDirectory As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents FolderBrowserDialogInstallationDirectory As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
     Friend WithEvents Timer2 As System.Windows.Forms.Timer

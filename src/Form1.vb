@@ -197,11 +197,11 @@ Public Class Form1
             LabelCurrentVersion.Text = "Current Version: " & installedQCVersion
             LabelNewestVersion.Text = "Newest Version: " & newestQCVersion
 
-            Dim registsryDirectory As RegistryKey
-            registsryDirectory = Registry.CurrentUser.OpenSubKey(registryDirectoryLocation)
-            If Not IsNothing(registsryDirectory) Then
+            Dim registryDirectory As RegistryKey
+            registryDirectory = Registry.CurrentUser.OpenSubKey(registryDirectoryLocation)
+            If Not IsNothing(registryDirectory) Then
 
-                programLocation = registsryDirectory.GetValue(registryDirectoryKeyName)
+                programLocation = registryDirectory.GetValue(registryDirectoryKeyName)
 
                 If String.IsNullOrEmpty(programLocation) Or Not Directory.Exists(programLocation) Then
                     programLocation = localPath
@@ -420,14 +420,14 @@ Public Class Form1
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Timer2.Stop()
-        If FolderBrowserDialogInstalltionDirectory.ShowDialog = DialogResult.OK Then
+        If FolderBrowserDialogInstallationDirectory.ShowDialog = DialogResult.OK Then
 
             Dim key As RegistryKey
             key = Registry.CurrentUser.OpenSubKey(registryDirectoryLocation, True)
             If IsNothing(key) Then
                 key = Registry.CurrentUser.CreateSubKey(registryDirectoryLocation, RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
-            key.SetValue(registryDirectoryKeyName, FolderBrowserDialogInstalltionDirectory.SelectedPath)
+            key.SetValue(registryDirectoryKeyName, FolderBrowserDialogInstallationDirectory.SelectedPath)
 
             System.Diagnostics.Process.Start(Application.ExecutablePath)
             Close()
@@ -446,8 +446,8 @@ Public Class Form1
     End Sub
 
     Private Sub appShortcutToStartMenu(app As String)
-        Dim startMenduLocation As String = Environment.GetFolderPath(System.Environment.SpecialFolder.StartMenu)
-        Dim shortcutPath As String = Path.Combine(startMenduLocation, shortcutName & ".lnk")
+        Dim startMenuLocation As String = Environment.GetFolderPath(System.Environment.SpecialFolder.StartMenu)
+        Dim shortcutPath As String = Path.Combine(startMenuLocation, shortcutName & ".lnk")
         If Not File.Exists(shortcutPath) Then
             createShortcut(app, shortcutPath)
         End If
