@@ -105,15 +105,14 @@ Public Class Form1
 
             Next
             bRequirePatch = False
-            Dim newestdeps As List(Of DependencyInfo) = dependencies.ToArray.ToList
 
             Dim found As Boolean = False
-            For i As Integer = newestdeps.Count - 1 To 0 Step -1
+            For i As Integer = dependencies.Count - 1 To 0 Step -1
                 found = False
                 For j As Integer = 0 To localfiles.Count - 1
-                    If newestdeps(i).FileName = localfiles(j).filename Then
+                    If dependencies(i).FileName = localfiles(j).filename Then
 
-                        If newestdeps(i).Version = localfiles(j).version Then
+                        If dependencies(i).Version = localfiles(j).version Then
                         Else
                             bRequirePatch = True
                             found = True
