@@ -1,4 +1,4 @@
-''' <summary>"Verzeichnis ändern" (J6).</summary>
+''' <summary>"Verzeichnis ändern".</summary>
 Public Class DirectoryTests
 
     <Fact>

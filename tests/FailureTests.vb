@@ -1,4 +1,4 @@
-''' <summary>Failures (J7): a message, then quescallstarter.log and the end of the process.</summary>
+''' <summary>Failures: a message, then quescallstarter.log and the end of the process.</summary>
 Public Class FailureTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Install (J1, J3) and the Start menu entry and desktop shortcut (J5).</summary>
+''' <summary>Install and the Start menu entry and desktop shortcut.</summary>
 Public Class InstallTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>A start when all is current (J2) and Update (J4).</summary>
+''' <summary>A start when all is current and Update.</summary>
 Public Class UpdateTests
 
     <Fact>
